@@ -79,7 +79,7 @@ Public Class Form1
         ' for a default once, before any processing.
         For Each foundFile As String In My.Computer.FileSystem.GetFiles(ImageFolder.Text, Opt, astrExts)
             'Skip any files that are already processed
-            If foundFile.Contains("\Completed\") Then GoTo SkipFile
+            If foundFile.Contains(Path.DirectorySeparatorChar & "Completed" & Path.DirectorySeparatorChar) Then GoTo SkipFile
             FakeImageCount = FakeImageCount + 1
             ImagesFound = True
             EPSGCode = GetEPSGCode(foundFile)
@@ -106,8 +106,9 @@ SkipFile:
                     If CheckEPSGValidity(LastEPSGCode) = False Then MsgBox("Invalid EPSG Code for default") : MsgBox("Exiting. Nothing done.") : Exit Sub
                     'Ask for pixel size to use in reprojecting missing EPSG images
                     DefaultPixelSize = Convert.ToDouble(GetSetting("QuavaTro", "ProgramSettings", "DefaultPixelSize", "1.0"))
-                    DefaultPixelSize = InputBox("We also need to know the pixel size for the images without projection info. Type one in now to use as default(in meters):", "DefaultPixelSize", DefaultPixelSize)
-                    If String.IsNullOrEmpty(DefaultPixelSize) Then MsgBox("Exiting. Nothing done.") : Exit Sub
+                    Dim DefaultPixelSizeText As String = InputBox("We also need to know the pixel size for the images without projection info. Type one in now to use as default(in meters):", "DefaultPixelSize", DefaultPixelSize)
+                    If String.IsNullOrEmpty(DefaultPixelSizeText) Then MsgBox("Exiting. Nothing done.") : Exit Sub
+                    DefaultPixelSize = DefaultPixelSizeText
 
                 End If
             End If
@@ -144,7 +145,7 @@ SkipFile:
         'For each tile, change projection
         For Each foundFile As String In My.Computer.FileSystem.GetFiles(ImageFolder.Text, Opt, astrExts)
             'Skip any files that are already processed
-            If foundFile.Contains("\Completed\") Then GoTo SkipThisFile
+            If foundFile.Contains(Path.DirectorySeparatorChar & "Completed" & Path.DirectorySeparatorChar) Then GoTo SkipThisFile
             EPSGCode = Nothing
             EPSGCode = GetEPSGCode(foundFile)
             If EPSGCode = "-1" Then
@@ -389,7 +390,7 @@ SkipThisFile:
     End Sub
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        FWTools_Dir_32Bit = GetSetting("QuavaTro", "ProgramSettings", "FWTools_DIR_32bit", "")
+        FWTools_Dir_32Bit = GetSetting("QuavaTro", "ProgramSettings", "FWTools_DIR_32Bit", "")
         If String.IsNullOrEmpty(FWTools_Dir_32Bit) Then
             FWTools_Dir_32Bit = "C:\Program Files (x86)\FWTools2.4.7"
 ReEval:
@@ -413,7 +414,7 @@ ReEval64:
         SaveSetting("QuavaTro", "ProgramSettings", "FWTools_DIR_64Bit", FWTools_Dir_64Bit)
 
         'Save this as we switch between 32 and 64 bit versions of FWTools but we want to keep the same PATH information.
-        OriginalPath = Environment.GetEnvironmentVariable("Path")
+        OriginalPath = Environment.GetEnvironmentVariable("PATH")
 
         'Set the environment variables for the next runs
         Set64BitEnv()
@@ -588,17 +589,17 @@ ReEval64:
     End Function
 
     Private Sub Set64BitEnv()
-        SetEnvironmentVariable("GDAL_DRIVER_PATH", FWTools_Dir_64Bit + "\bin\plugins")
-        SetEnvironmentVariable("PROJ_LIB", FWTools_Dir_64Bit + "\proj_lib")
-        SetEnvironmentVariable("PROJSO", FWTools_Dir_64Bit + "\bin\proj.dll")
-        SetEnvironmentVariable("GEOTIFF_CSV", FWTools_Dir_64Bit + "\data")
-        SetEnvironmentVariable("GDAL_DATA", FWTools_Dir_64Bit + "\data")
+        SetEnvironmentVariable("GDAL_DRIVER_PATH", Path.Combine(FWTools_Dir_64Bit, "bin", "plugins"))
+        SetEnvironmentVariable("PROJ_LIB", Path.Combine(FWTools_Dir_64Bit, "proj_lib"))
+        SetEnvironmentVariable("PROJSO", Path.Combine(FWTools_Dir_64Bit, "bin", "proj.dll"))
+        SetEnvironmentVariable("GEOTIFF_CSV", Path.Combine(FWTools_Dir_64Bit, "data"))
+        SetEnvironmentVariable("GDAL_DATA", Path.Combine(FWTools_Dir_64Bit, "data"))
         SetEnvironmentVariable("FWTOOLS_DIR", FWTools_Dir_64Bit + "")
         ' PATH is rebuilt from OriginalPath on every switch, so repeated switches never stack
         ' FWTools directories. OriginalPath must be read in Form1_Load before the first
         ' Set64BitEnv.
-        SetEnvironmentVariable("PATH", FWTools_Dir_64Bit + "\bin;" + FWTools_Dir_64Bit + "\python;" + OriginalPath)
-        SetEnvironmentVariable("PYTHONPATH", FWTools_Dir_64Bit + "\pymod")
+        SetEnvironmentVariable("PATH", Path.Combine(FWTools_Dir_64Bit, "bin") + Path.PathSeparator + Path.Combine(FWTools_Dir_64Bit, "python") + Path.PathSeparator + OriginalPath)
+        SetEnvironmentVariable("PYTHONPATH", Path.Combine(FWTools_Dir_64Bit, "pymod"))
 
     End Sub
     ''' <summary>
@@ -606,14 +607,14 @@ ReEval64:
     ''' bin\plugins.
     ''' </summary>
     Private Sub Set32BitEnv()
-        SetEnvironmentVariable("GDAL_DRIVER_PATH", FWTools_Dir_32Bit + "\gdal_plugins")
-        SetEnvironmentVariable("PROJ_LIB", FWTools_Dir_32Bit + "\proj_lib")
-        SetEnvironmentVariable("GEOTIFF_CSV", FWTools_Dir_32Bit + "\data")
-        SetEnvironmentVariable("GDAL_DATA", FWTools_Dir_32Bit + "\data")
+        SetEnvironmentVariable("GDAL_DRIVER_PATH", Path.Combine(FWTools_Dir_32Bit, "gdal_plugins"))
+        SetEnvironmentVariable("PROJ_LIB", Path.Combine(FWTools_Dir_32Bit, "proj_lib"))
+        SetEnvironmentVariable("GEOTIFF_CSV", Path.Combine(FWTools_Dir_32Bit, "data"))
+        SetEnvironmentVariable("GDAL_DATA", Path.Combine(FWTools_Dir_32Bit, "data"))
         SetEnvironmentVariable("FWTOOLS_DIR", FWTools_Dir_32Bit + "")
-        SetEnvironmentVariable("PATH", FWTools_Dir_32Bit + "\bin;" + FWTools_Dir_32Bit + "\python;" + OriginalPath)
-        SetEnvironmentVariable("PYTHONPATH", FWTools_Dir_32Bit + "\pymod")
-        SetEnvironmentVariable("PROJSO", FWTools_Dir_32Bit + "\bin\proj.dll")
+        SetEnvironmentVariable("PATH", Path.Combine(FWTools_Dir_32Bit, "bin") + Path.PathSeparator + Path.Combine(FWTools_Dir_32Bit, "python") + Path.PathSeparator + OriginalPath)
+        SetEnvironmentVariable("PYTHONPATH", Path.Combine(FWTools_Dir_32Bit, "pymod"))
+        SetEnvironmentVariable("PROJSO", Path.Combine(FWTools_Dir_32Bit, "bin", "proj.dll"))
 
     End Sub
     'Functions to simulate GDAL_UTIL (should be native C#)
@@ -745,7 +746,7 @@ ReEval64:
 
 
         ' Runs gdaltindex under the 32-bit environment.
-        Return RunExe("GdalTindex", OutputPath & "\mosaic.shp " & UNCPath2 + "\*.tif", True)
+        Return RunExe("gdaltindex", OutputPath & "\mosaic.shp " & UNCPath2 + "\*.tif", True)
     End Function
 
     ''' <summary>
@@ -762,7 +763,7 @@ ReEval64:
 
         Else
             System.IO.File.Move(TName, FromFName)
-            thisresult = RunExe("Gdal_Translate", "-co compress=jpeg -co photometric=YCBCR -co tiled=yes " + FromFName + " " + TName)
+            thisresult = RunExe("gdal_translate", "-co compress=jpeg -co photometric=YCBCR -co tiled=yes " + FromFName + " " + TName)
             System.IO.File.Delete(FromFName)
         End If
 
@@ -775,9 +776,9 @@ ReEval64:
     ''' </summary>
     Private Function GenerateOverlays(ByVal TName As String)
         If ElevationData.Checked = True Then
-            Return RunExe("GdalAddo", "-r gauss --config INTERLEAVE_OVERVIEW PIXEL " + TName + " 2 4 8 16 32 64")
+            Return RunExe("gdaladdo", "-r gauss --config INTERLEAVE_OVERVIEW PIXEL " + TName + " 2 4 8 16 32 64")
         Else
-            Return RunExe("GdalAddo", "-r gauss --config INTERLEAVE_OVERVIEW PIXEL --config COMPRESS_OVERVIEW JPEG " + TName + " 2 4 8 16 32 64")
+            Return RunExe("gdaladdo", "-r gauss --config INTERLEAVE_OVERVIEW PIXEL --config COMPRESS_OVERVIEW JPEG " + TName + " 2 4 8 16 32 64")
         End If
     End Function
 
@@ -800,7 +801,7 @@ ReEval64:
 
         NewApp = New System.Diagnostics.Process
         AppStartInfo = New System.Diagnostics.ProcessStartInfo(szPath)
-        AppStartInfo.Arguments = ExeArgs
+        AppStartInfo.Arguments = ExeArgs.Replace("\", Path.DirectorySeparatorChar)
         NewApp.StartInfo = AppStartInfo
         NewApp.Start()
 
@@ -932,7 +933,7 @@ ReEval64:
         poLayer.GetExtent(sEnv, 0)
         FeatureCount = poLayer.GetFeatureCount(0)
         Dim Coords As String
-        Coords = "GEOGCS[""WGS 84"",DATUM[""WGS_1984"",""SPHEROID[""WGS 84"",6378137,298.2572235630016,AUTHORITY[""EPSG"",""7030""]],AUTHORITY[""EPSG"",""6326""]],PRIMEM[""Greenwich"",0],UNIT[""degree"",0.0174532925199433],AUTHORITY[""EPSG"",""4326""]]"
+        Coords = "GEOGCS[""WGS 84"",DATUM[""WGS_1984"",SPHEROID[""WGS 84"",6378137,298.2572235630016,AUTHORITY[""EPSG"",""7030""]],AUTHORITY[""EPSG"",""6326""]],PRIMEM[""Greenwich"",0],UNIT[""degree"",0.0174532925199433],AUTHORITY[""EPSG"",""4326""]]"
         IO.File.WriteAllText(TheFolder + "\mosaic.prj", Coords)
 
         Dim properties As String
@@ -966,7 +967,7 @@ ReEval64:
         TheCount = 0
         For Each foundFile As String In My.Computer.FileSystem.GetFiles(ImageFolder.Text, Opt, astrExts)
             'Only move files that are already processed
-            If foundFile.Contains("\Completed\") Then
+            If foundFile.Contains(Path.DirectorySeparatorChar & "Completed" & Path.DirectorySeparatorChar) Then
                 Dim NewLocation As String
                 ' Keeps everything before "Completed", including the trailing backslash.
                 ' "C:\In\Completed\a.tif" goes back to "C:\In\a.tif".
@@ -1066,7 +1067,7 @@ ReEval64:
             RunExe("gdalbuildvrt", "-input_file_list " + fl + " " + VRTFile, True)
             ' Output goes to the DegreeOverviews subfolder. Top-level searches of OutputFolder
             ' therefore never pick these files up as tiles.
-            TIFFFile = OutputFolder.Text + "\DegreeOverviews" + "\" + Path.GetFileNameWithoutExtension(fl) + ".TIF"
+            TIFFFile = OutputFolder.Text + "\DegreeOverviews" + "\" + Path.GetFileNameWithoutExtension(fl) + ".tif"
             ' Warps at 16 times the last tile's pixel width. 0.000008998230948 * 16 =
             ' 0.000143971695168.
             WarpToGTiff4326(VRTFile, TIFFFile, "4326", DirectoryResolutionDeg, InterpolationMethod.SelectedItem)

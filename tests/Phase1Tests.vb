@@ -1,0 +1,80 @@
+Imports QuavaTro
+
+Public Class Phase1Tests
+    <Fact>
+    Public Sub TilesAProjectedImageAndMovesItToCompleted()
+        Dim input As String = NewFolder(), output As String = NewFolder()
+        MakeImage(input, "utm.tif")
+        Using dialogs As New Dialogs, form As Form1 = Start(input, output)
+            Phase1(form, dialogs)
+            Assert.Contains("Ready to process folder", dialogs.Said(0))
+            Assert.Equal(2, dialogs.Said.Count)
+        End Using
+        ' The image meets one cell: 35.4375 to 35.5 N, 97.5625 to 97.5 W. 10 m is 0.0000899823 degrees
+        ' a pixel, so a tile is 695 pixels, and 2 more on each side for the overlap.
+        Assert.Equal({Path.Combine(output, "35097-D51.tif")}, Directory.GetFiles(output))
+        Dim tile As String() = Info(Path.Combine(output, "35097-D51.tif"))
+        Assert.Contains("Size is 699, 699", tile)
+        Assert.Contains("    ID[""EPSG"",4326]]", tile)
+        Assert.Contains("Origin = (-97.562724955773703,35.500224955773696)", tile)
+        Assert.Contains("    Computed Min/Max=0.000,200.000", tile)
+        Assert.Equal({Path.Combine(input, "Completed", "utm.tif")}, Directory.GetFiles(input, "*", SearchOption.AllDirectories))
+    End Sub
+
+    <Fact>
+    Public Sub AsksForADefaultWhereAnImageHasNoProjection()
+        Dim input As String = NewFolder(), output As String = NewFolder()
+        Dim image As String = MakeImage(input, "plain.tif", "-bands 3 -burn 200")
+        Using dialogs As New Dialogs, form As Form1 = Start(input, output)
+            ' Cancel at the pixel size; a code that is not one; SKIP.
+            dialogs.Answer("OK", "32614").Answer("Cancel").Answer("OK")
+            dialogs.Answer("OK", "abc").Answer("OK").Answer("OK")
+            dialogs.Answer("OK", "SKIP").Answer("OK").Answer("OK")
+            For run As Integer = 1 To 3
+                form.Button3.PerformClick()
+            Next
+            Assert.Contains(image, dialogs.Said(0))
+            Assert.Contains("pixel size", dialogs.Said(1))
+            Assert.Contains("Exiting. Nothing done.", dialogs.Said(2))
+            Assert.Contains("Invalid EPSG Code", dialogs.Said(4))
+            Assert.Contains("Exiting. Nothing done.", dialogs.Said(5))
+            Assert.Contains("Tile Conversion Completed", dialogs.Said(8))
+            Assert.Empty(Directory.GetFiles(output))
+            Assert.True(File.Exists(image))
+            ' The code given is the one the image is warped from: its tile lies where UTM 14N puts it.
+            dialogs.Answer("OK", "32614").Answer("OK", "10").Answer("OK").Answer("OK")
+            form.Button3.PerformClick()
+            Assert.Equal(13, dialogs.Said.Count)
+        End Using
+        Assert.Equal({Path.Combine(output, "35097-D51.tif")}, Directory.GetFiles(output))
+        Assert.False(File.Exists(image))
+    End Sub
+
+    <Fact>
+    Public Sub ElevationTilesHaveOneFloatBandFilledWithNoData()
+        Dim input As String = NewFolder(), output As String = NewFolder()
+        MakeImage(input, "dem.tif", "-a_srs EPSG:32614 -bands 1 -ot Float32 -burn 300")
+        Using dialogs As New Dialogs, form As Form1 = Start(input, output)
+            form.ElevationData.Checked = True
+            form.NearBlack.Checked = False
+            Phase1(form, dialogs)
+        End Using
+        Dim tile As String() = Info(Path.Combine(output, "35097-D51.tif"))
+        Assert.Contains(tile, Function(line) line.StartsWith("Band 1 ") AndAlso line.Contains("Type=Float32"))
+        Assert.DoesNotContain(tile, Function(line) line.StartsWith("Band 2"))
+        Assert.Contains("    Computed Min/Max=-32767.000,300.000", tile)
+    End Sub
+
+    <Fact>
+    Public Sub CancelAtReadyDoesNothing()
+        Dim input As String = NewFolder(), output As String = NewFolder()
+        Dim image As String = MakeImage(input, "utm.tif")
+        Using dialogs As New Dialogs, form As Form1 = Start(input, output)
+            dialogs.Answer("Cancel").Answer("OK")
+            form.Button3.PerformClick()
+            Assert.Contains("Exiting. Nothing done.", dialogs.Said(1))
+        End Using
+        Assert.Empty(Directory.GetFiles(output))
+        Assert.True(File.Exists(image))
+    End Sub
+End Class
