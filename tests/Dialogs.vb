@@ -9,6 +9,16 @@ Public Class Dialogs
     Private WithEvents Ticker As New Timer With {.Interval = 50, .Enabled = True}
     Private Answered As Form
 
+    ' The program's End (at the FWTools prompt) would close the test run as if it had passed.
+    Public Sub New()
+        AddHandler AppDomain.CurrentDomain.ProcessExit, AddressOf Ended
+    End Sub
+
+    Private Sub Ended(ByVal sender As Object, ByVal e As EventArgs)
+        Console.Error.WriteLine("The program ended during a test. Its dialogs said: " & String.Join(" | ", Said))
+        Process.GetCurrentProcess().Kill()
+    End Sub
+
     ' Clicks the button so named, after typing the text (into a text box, or a folder chosen in a tree).
     Public Function Answer(ByVal button As String, Optional ByVal typed As String = Nothing) As Dialogs
         Answers.Enqueue({button, typed})
@@ -68,5 +78,6 @@ Public Class Dialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Ticker.Dispose()
+        RemoveHandler AppDomain.CurrentDomain.ProcessExit, AddressOf Ended
     End Sub
 End Class

@@ -6,8 +6,13 @@ Imports QuavaTro
 Public Module Program
     Public ReadOnly FWTools As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "FWTools"))
 
-    ' Forgets every saved setting; with a folder, keeps it as the FWTools folder an earlier start saved.
+    ' The PATH the tests started with; each start of the program adds FWTools to it.
+    Private ReadOnly StartPath As String = Environment.GetEnvironmentVariable("PATH")
+
+    ' Forgets every saved setting and what an earlier start set in PATH; with a folder, keeps it as
+    ' the FWTools folder an earlier start saved.
     Public Sub NewSettings(Optional ByVal fwtoolsFolder As String = Nothing)
+        Environment.SetEnvironmentVariable("PATH", StartPath)
         Try
             DeleteSetting("QuavaTro")
         Catch ex As ArgumentException
