@@ -51,21 +51,6 @@ Public Class Phase1Tests
     End Sub
 
     <Fact>
-    Public Sub ElevationTilesHaveOneFloatBandFilledWithNoData()
-        Dim input As String = NewFolder(), output As String = NewFolder()
-        MakeImage(input, "dem.tif", "-a_srs EPSG:32614 -bands 1 -ot Float32 -burn 300")
-        Using dialogs As New Dialogs, form As Form1 = Start(input, output)
-            form.ElevationData.Checked = True
-            form.NearBlack.Checked = False
-            Phase1(form, dialogs)
-        End Using
-        Dim tile As String() = Info(Path.Combine(output, "35097-D51.tif"))
-        Assert.Contains(tile, Function(line) line.StartsWith("Band 1 ") AndAlso line.Contains("Type=Float32"))
-        Assert.DoesNotContain(tile, Function(line) line.StartsWith("Band 2"))
-        Assert.Contains("    Computed Min/Max=-32767.000,300.000", tile)
-    End Sub
-
-    <Fact>
     Public Sub CancelAtReadyDoesNothing()
         Dim input As String = NewFolder(), output As String = NewFolder()
         Dim image As String = MakeImage(input, "utm.tif")

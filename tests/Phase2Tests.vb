@@ -23,17 +23,23 @@ Public Class Phase2Tests
         Assert.Equal({Path.Combine(output, "35097-D51.tif")}, Directory.GetFiles(output))
     End Sub
 
+    ' Phase 1 makes elevation tiles of one Float32 band filled with -32767 where the image is not;
+    ' Phase 2 leaves them uncompressed, with overviews.
     <Fact>
-    Public Sub LeavesElevationTilesUncompressedWithOverviews()
+    Public Sub ElevationTilesHaveOneFloatBandAndStayUncompressed()
         Dim input As String = NewFolder(), output As String = NewFolder()
         MakeImage(input, "dem.tif", "-a_srs EPSG:32614 -bands 1 -ot Float32 -burn 300")
         Using dialogs As New Dialogs, form As Form1 = Start(input, output)
             form.ElevationData.Checked = True
+            form.NearBlack.Checked = False
             Phase1(form, dialogs)
             dialogs.Answer("OK")
             form.Button4.PerformClick()
         End Using
         Dim tile As String() = Info(Path.Combine(output, "35097-D51.tif"))
+        Assert.Contains(tile, Function(line) line.StartsWith("Band 1 ") AndAlso line.Contains("Type=Float32"))
+        Assert.DoesNotContain(tile, Function(line) line.StartsWith("Band 2"))
+        Assert.Contains("    Computed Min/Max=-32767.000,300.000", tile)
         Assert.DoesNotContain(tile, Function(line) line.Contains("COMPRESSION="))
         Assert.Equal({"Overviews: 350x350, 175x175, 88x88, 44x44, 22x22, 11x11"}, Overviews(tile))
     End Sub
