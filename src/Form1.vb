@@ -154,9 +154,9 @@ SkipFile:
             End If
 
             Desired4326PixelSize = GetDesired4326PixelSize(foundFile)
-            ' GetDesired4326PixelSize returns 0 when it can't read the file. The constant then
-            ' turns the default size in meters into degrees: 1.0 m gives 0.000008998230948, 0.5 m
-            ' gives 0.000004499115474.
+            ' GetDesired4326PixelSize returns 0 when it can't read the file or the file has no
+            ' projection info. The constant then turns the default size in meters into degrees:
+            ' 1.0 m gives 0.000008998230948, 0.5 m gives 0.000004499115474.
             If Desired4326PixelSize = 0 Then Desired4326PixelSize = 0.000008998230948 * DefaultPixelSize
 
             ' Files skipped for having no EPSG code don't advance the bar, so it can stop short of
@@ -325,6 +325,7 @@ SkipFile:
             Kill(TempFolder.Text + "\JALVOTIXRasterTemp.tif")
 
             'Finshed with all QQTiles 
+            oDS.ReleaseResultSet(poLayer)
             poLayer.Dispose()
             oDS.Dispose()
 
@@ -527,8 +528,8 @@ ReEval64:
     End Function
 
     ''' <summary>
-    ''' A code counts as valid when SetWellKnownGeogCS and ExportToWkt complete without an
-    ''' exception.
+    ''' A code counts as valid when SetFromUserInput and ExportToWkt complete without an
+    ''' exception. SetFromUserInput takes projected codes as well as geographic ones.
     ''' </summary>
     Private Function CheckEPSGValidity(ByVal EPSGCode) As Boolean
         Dim WKTBuffer As String
@@ -536,7 +537,7 @@ ReEval64:
         spatialref = New OSGeo.OSR.SpatialReference("")
         WKTBuffer = ""
         Try
-            spatialref.SetWellKnownGeogCS("EPSG:" & EPSGCode)
+            spatialref.SetFromUserInput("EPSG:" & EPSGCode)
             Dim Retval As String = spatialref.GetAuthorityCode("PROJCS")
             WKTBuffer = spatialref.ExportToWkt(WKTBuffer)
             CheckEPSGValidity = True
@@ -575,7 +576,12 @@ ReEval64:
 
             ' Pixel height in source units, times meters per unit, times the degrees-per-meter
             ' constant. Example: 1 m UTM pixels with linear units 1.0 give 0.000008998230948.
-            GetDesired4326PixelSize = 0.000008998230948 * ThisPixelSizeDeg * z
+            ' Degree pixels are kept as they are. Without projection info it stays 0.
+            If spatialref.IsGeographic() = 1 Then
+                GetDesired4326PixelSize = ThisPixelSizeDeg
+            ElseIf spatialref.IsProjected() = 1 Then
+                GetDesired4326PixelSize = 0.000008998230948 * ThisPixelSizeDeg * z
+            End If
 
         Catch ex As Exception
 
@@ -647,11 +653,11 @@ ReEval64:
         End Try
         ' Reprojects to EPSG:4326 with square pixels of Desired4326PixelSize. SOURCE_EXTRA=2 reads
         ' extra source pixels at chunk edges.
-        Return RunExe("gdalwarp", " -s_srs epsg:" & FromEPSG & " -r " & InterpolationMethod & " -t_srs epsg:4326 -wo SOURCE_EXTRA=2 --config GDAL_CACHEMAX 400 -wm 400 -tr " & Desired4326PixelSize & " " & Desired4326PixelSize & " -co bigtiff=yes -of gtiff " & Chr(34) & FromFile & Chr(34) & " " & ToFile)
+        Return RunExe("gdalwarp", " -s_srs epsg:" & FromEPSG & " -r " & InterpolationMethod & " -t_srs epsg:4326 -wo SOURCE_EXTRA=2 --config GDAL_CACHEMAX 400 -wm 400 -tr " & Desired4326PixelSize & " " & Desired4326PixelSize & " -co bigtiff=yes -of gtiff " & Chr(34) & FromFile & Chr(34) & " " & Chr(34) & ToFile & Chr(34))
     End Function
 
     Private Function DoNearBlack(ByVal fname As String) As Object
-        Return RunExe("nearblack", fname)
+        Return RunExe("nearblack", Chr(34) & fname & Chr(34))
     End Function
 
     Private Function MergeTwoGTiffs(ByVal Source As String, ByVal Destination As String)
@@ -707,7 +713,7 @@ ReEval64:
             TransFormInfo2 = "0"
         End If
 
-        If result = False Then result = RunExe("gdalwarp", " -s_srs epsg:4326 -t_srs epsg:4326 -srcnodata " & TransFormInfo & " -dstnodata " & TransFormInfo2 & " --config GDAL_CACHEMAX 400 -wm 400 " & Source & " " & Destination, False)
+        If result = False Then result = RunExe("gdalwarp", " -s_srs epsg:4326 -t_srs epsg:4326 -srcnodata " & TransFormInfo & " -dstnodata " & TransFormInfo2 & " --config GDAL_CACHEMAX 400 -wm 400 " & Chr(34) & Source & Chr(34) & " " & Chr(34) & Destination & Chr(34), False)
 
         If result = True Then
 
@@ -746,13 +752,13 @@ ReEval64:
 
 
         ' Runs gdaltindex under the 32-bit environment.
-        Return RunExe("gdaltindex", OutputPath & "\mosaic.shp " & UNCPath2 + "\*.tif", True)
+        Return RunExe("gdaltindex", Chr(34) & OutputPath & "\mosaic.shp" & Chr(34) & " " & Chr(34) & UNCPath2 + "\*.tif" & Chr(34), True)
     End Function
 
     ''' <summary>
     ''' gdal_translate can't read and write the same file, so the tile is renamed to TName + ".tif"
-    ''' first, translated back to TName and the copy deleted. JPEG with YCbCr applies only to the
-    ''' 3-band byte imagery tiles. Elevation tiles are left untouched and the result stays False.
+    ''' first, translated back to TName and the copy deleted, or renamed back if that fails. JPEG
+    ''' with YCbCr applies only to the 3-band byte imagery tiles. Elevation tiles are left untouched and the result stays False.
     ''' </summary>
     Private Function CompressTile(ByVal TName As String)
         Dim FromFName As String
@@ -763,8 +769,15 @@ ReEval64:
 
         Else
             System.IO.File.Move(TName, FromFName)
-            thisresult = RunExe("gdal_translate", "-co compress=jpeg -co photometric=YCBCR -co tiled=yes " + FromFName + " " + TName)
-            System.IO.File.Delete(FromFName)
+            thisresult = RunExe("gdal_translate", "-co compress=jpeg -co photometric=YCBCR -co tiled=yes " + Chr(34) + FromFName + Chr(34) + " " + Chr(34) + TName + Chr(34))
+            ' The copy is deleted only when the compressed tile was written; otherwise it gets
+            ' its name back, so a failed tile stays as it was.
+            If thisresult = True Then
+                System.IO.File.Delete(FromFName)
+            Else
+                System.IO.File.Delete(TName)
+                System.IO.File.Move(FromFName, TName)
+            End If
         End If
 
         Return (thisresult)
@@ -776,9 +789,9 @@ ReEval64:
     ''' </summary>
     Private Function GenerateOverlays(ByVal TName As String)
         If ElevationData.Checked = True Then
-            Return RunExe("gdaladdo", "-r gauss --config INTERLEAVE_OVERVIEW PIXEL " + TName + " 2 4 8 16 32 64")
+            Return RunExe("gdaladdo", "-r gauss --config INTERLEAVE_OVERVIEW PIXEL " + Chr(34) + TName + Chr(34) + " 2 4 8 16 32 64")
         Else
-            Return RunExe("gdaladdo", "-r gauss --config INTERLEAVE_OVERVIEW PIXEL --config COMPRESS_OVERVIEW JPEG " + TName + " 2 4 8 16 32 64")
+            Return RunExe("gdaladdo", "-r gauss --config INTERLEAVE_OVERVIEW PIXEL --config COMPRESS_OVERVIEW JPEG " + Chr(34) + TName + Chr(34) + " 2 4 8 16 32 64")
         End If
     End Function
 
@@ -1064,7 +1077,7 @@ ReEval64:
 
         For Each fl As String In My.Computer.FileSystem.GetFiles(OutputFolder.Text, FileIO.SearchOption.SearchTopLevelOnly, AstrExts)
             VRTFile = OutputFolder.Text + "\" + Path.GetFileNameWithoutExtension(fl) + ".VRT"
-            RunExe("gdalbuildvrt", "-input_file_list " + fl + " " + VRTFile, True)
+            RunExe("gdalbuildvrt", "-input_file_list " + Chr(34) + fl + Chr(34) + " " + Chr(34) + VRTFile + Chr(34), True)
             ' Output goes to the DegreeOverviews subfolder. Top-level searches of OutputFolder
             ' therefore never pick these files up as tiles.
             TIFFFile = OutputFolder.Text + "\DegreeOverviews" + "\" + Path.GetFileNameWithoutExtension(fl) + ".tif"

@@ -41,13 +41,21 @@ Public Class Phase1Tests
             Assert.Contains("Tile Conversion Completed", dialogs.Said(8))
             Assert.Empty(Directory.GetFiles(output))
             Assert.True(File.Exists(image))
-            ' The code given is the one the image is warped from: its tile lies where UTM 14N puts it.
-            dialogs.Answer("OK", "32614").Answer("OK", "10").Answer("OK").Answer("OK")
+            ' The code given is the one the image is warped from: its tile lies where UTM 14N puts it,
+            ' in pixels of the size given, 20 m.
+            dialogs.Answer("OK", "32614").Answer("OK", "20").Answer("OK").Answer("OK")
             form.Button3.PerformClick()
             Assert.Equal(13, dialogs.Said.Count)
+            Assert.Equal({Path.Combine(output, "35097-D51.tif")}, Directory.GetFiles(output))
+            Assert.Contains("Size is 352, 352", Info(Path.Combine(output, "35097-D51.tif")))
+            Assert.False(File.Exists(image))
+            ' An image in degrees (EPSG:4326 has no PROJCS code) keeps its own 0.0001 degree pixels.
+            Tool("gdal_create", "-of GTiff -outsize 100 100 -a_ullr -97.43 35.48 -97.42 35.47 -a_srs EPSG:4326 -bands 3 -burn 200", Path.Combine(input, "geo.tif"))
+            dialogs.Answer("OK", "4326").Answer("OK").Answer("OK").Answer("OK")
+            form.Button3.PerformClick()
+            Assert.Contains("Tile Conversion Completed", dialogs.Said(16))
         End Using
-        Assert.Equal({Path.Combine(output, "35097-D51.tif")}, Directory.GetFiles(output))
-        Assert.False(File.Exists(image))
+        Assert.Contains("Size is 630, 630", Info(Path.Combine(output, "35097-D41.tif")))
     End Sub
 
     <Fact>

@@ -12,15 +12,18 @@ Public Class Phase2Tests
         MakeImage(input, "utm.tif")
         Using dialogs As New Dialogs, form As Form1 = Start(input, output)
             Phase1(form, dialogs)
+            ' A file that can't be compressed stays as it was.
+            File.WriteAllText(Path.Combine(output, "bad.tif"), "not an image")
             dialogs.Answer("OK")
             form.Button4.PerformClick()
             Assert.Contains("Compression and overviews complete", dialogs.Said.Last())
         End Using
+        Assert.Equal("not an image", File.ReadAllText(Path.Combine(output, "bad.tif")))
         Dim tile As String() = Info(Path.Combine(output, "35097-D51.tif"))
         Assert.Contains("  COMPRESSION=YCbCr JPEG", tile)
         Assert.Contains(tile, Function(line) line.StartsWith("Band 1 Block=256x256"))
         Assert.Equal(Enumerable.Repeat("Overviews: 350x350, 175x175, 88x88, 44x44, 22x22, 11x11", 3), Overviews(tile))
-        Assert.Equal({Path.Combine(output, "35097-D51.tif")}, Directory.GetFiles(output))
+        Assert.Equal({Path.Combine(output, "35097-D51.tif"), Path.Combine(output, "bad.tif")}, Directory.GetFiles(output).OrderBy(Function(f) f))
     End Sub
 
     ' Phase 1 makes elevation tiles of one Float32 band filled with -32767 where the image is not;

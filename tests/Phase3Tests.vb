@@ -10,10 +10,10 @@ Public Class Phase3Tests
             Phase3(form, dialogs, "Oklahoma")
         End Using
         Dim tile As String = Path.Combine(output, "35097-D51.tif")
-        Dim index As String = Tool("ogrinfo", "-al " & Path.Combine(output, "mosaic.shp"))
+        Dim index As String = Tool("ogrinfo", "-al", Path.Combine(output, "mosaic.shp"))
         Assert.Contains("Feature Count: 1" & vbLf, index)
         Assert.Contains("location (String) = /" & tile & vbLf, index)
-        Assert.Equal("EPSG:4326", Tool("gdalsrsinfo", "-o epsg " & Path.Combine(output, "mosaic.prj")).Trim())
+        Assert.Equal("EPSG:4326", Tool("gdalsrsinfo", "-o epsg", Path.Combine(output, "mosaic.prj")).Trim())
         Dim properties As String() = File.ReadAllLines(Path.Combine(output, "mosaic.properties"))
         Dim pixel As Double = 0.000089982309480
         Dim levels As Double()() = properties(1).Substring(7).Trim().Split(" "c).Select(Function(pair) pair.Split(","c).Select(Function(size) CDbl(size)).ToArray()).ToArray()

@@ -19,8 +19,8 @@ Public Class Phase4Tests
         Assert.Contains("    ID[""EPSG"",4326]]", overview)
         Assert.Contains("Pixel Size = (0.001439716951680,-0.001439716951680)", overview)
         Assert.Contains(overview, Function(line) line.Trim().StartsWith("Overviews:"))
-        Assert.Equal("EPSG:4326", Tool("gdalsrsinfo", "-o epsg " & Path.Combine(folder, "mosaic.prj")).Trim())
-        Assert.Contains("Feature Count: 1" & vbLf, Tool("ogrinfo", "-al -so " & Path.Combine(folder, "mosaic.shp")))
+        Assert.Equal("EPSG:4326", Tool("gdalsrsinfo", "-o epsg", Path.Combine(folder, "mosaic.prj")).Trim())
+        Assert.Contains("Feature Count: 1" & vbLf, Tool("ogrinfo", "-al -so", Path.Combine(folder, "mosaic.shp")))
         Dim properties As String() = File.ReadAllLines(Path.Combine(folder, "mosaic.properties"))
         Assert.Equal({"Name=Oklahoma_DegreeOverviews", "NumFiles=1"}, {properties(0), properties(4)})
     End Sub

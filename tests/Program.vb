@@ -32,12 +32,13 @@ Public Module Program
     End Function
 
     Public Function NewFolder() As String
-        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        ' With a space in its name, as a user's folders may have.
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName().Replace(".", " "))).FullName
     End Function
 
-    ' Runs one of GDAL's tools and gives back what it printed.
-    Public Function Tool(ByVal name As String, ByVal arguments As String) As String
-        Dim info As New ProcessStartInfo(name, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+    ' Runs one of GDAL's tools on a file and gives back what it printed.
+    Public Function Tool(ByVal name As String, ByVal arguments As String, ByVal file As String) As String
+        Dim info As New ProcessStartInfo(name, arguments & " """ & file & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using run As Process = Process.Start(info)
             Dim printed As String = run.StandardOutput.ReadToEnd()
             run.WaitForExit()
@@ -62,14 +63,14 @@ Public Module Program
 
     ' The lines of what gdalinfo says of a file, with each band's computed minimum and maximum.
     Public Function Info(ByVal file As String) As String()
-        Return Tool("gdalinfo", "-mm " & file).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Return Tool("gdalinfo", "-mm", file).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
     End Function
 
     ' A 1 km square image of 10 m pixels near 35.47 N, 97.52 W, given in UTM 14N coordinates; its
     ' projection and bands are in the options.
     Public Function MakeImage(ByVal folder As String, ByVal name As String, Optional ByVal options As String = "-a_srs EPSG:32614 -bands 3 -burn 200") As String
         Dim file As String = Path.Combine(folder, name)
-        Tool("gdal_create", "-of GTiff -outsize 100 100 -a_ullr 634000 3926500 635000 3925500 " & options & " " & file)
+        Tool("gdal_create", "-of GTiff -outsize 100 100 -a_ullr 634000 3926500 635000 3925500 " & options, file)
         Return file
     End Function
 End Module

@@ -1,7 +1,8 @@
 ' Stand-in for GDAL's .NET bindings (OSGeo.GDAL, OSGeo.OGR, OSGeo.OSR), which FWTools shipped and no
 ' registry here serves. It holds only the members that Form1 calls, each handing on to Debian's libgdal
 ' (libgdal.so from libgdal-dev) through its C API. A call throws with GDAL's message when GDAL reports an
-' error of class failure or fatal during it. File names may be joined with "\", as the Windows bindings
+' error of class failure or fatal during it; the SpatialReference calls that give back an OGRErr also throw
+' when it isn't 0, as the bindings did. File names may be joined with "\", as the Windows bindings
 ' accepted; they are handed on with "/". Strings go to GDAL as they are (LPStr), not as Declare's
 ' by-reference VB strings.
 Imports System.Runtime.InteropServices
@@ -46,6 +47,12 @@ Namespace GDAL
             Dim value As T = nativeCall()
             If CPLGetLastErrorType() >= 3 Then Throw New ApplicationException(Marshal.PtrToStringAnsi(CPLGetLastErrorMsg()))
             Return value
+        End Function
+
+        ' Throws when a call gives back an OGRErr other than 0 (OGRERR_NONE).
+        Friend Shared Function Succeeded(ByVal err As Integer) As Integer
+            If err <> 0 Then Throw New ApplicationException("OGR Error: " & err)
+            Return err
         End Function
 
         Friend Shared Function FileName(ByVal name As String) As String
@@ -183,16 +190,17 @@ Namespace OGR
         End Function
 
         Public Function GetLayerByIndex(ByVal index As Integer) As Layer
-            Return New Layer(GDAL.Gdal.Checked(Function() OGR_DS_GetLayer(handle, index)), Nothing)
+            Return New Layer(GDAL.Gdal.Checked(Function() OGR_DS_GetLayer(handle, index)))
         End Function
 
         Public Function ExecuteSQL(ByVal sql As String, ByVal spatialFilter As Geometry, ByVal dialect As String) As Layer
             Dim filter As IntPtr = If(spatialFilter Is Nothing, IntPtr.Zero, spatialFilter.handle)
-            Return New Layer(GDAL.Gdal.Checked(Function() OGR_DS_ExecuteSQL(handle, sql, filter, dialect)), Me)
+            Return New Layer(GDAL.Gdal.Checked(Function() OGR_DS_ExecuteSQL(handle, sql, filter, dialect)))
         End Function
 
-        Friend Sub ReleaseResultSet(ByVal layer As IntPtr)
-            OGR_DS_ReleaseResultSet(handle, layer)
+        ' Hands back a layer that ExecuteSQL made; disposing the layer does not.
+        Public Sub ReleaseResultSet(ByVal layer As Layer)
+            OGR_DS_ReleaseResultSet(handle, layer.handle)
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -207,13 +215,10 @@ Namespace OGR
         Private Declare Sub OGR_L_SetSpatialFilterRect Lib "gdal" (ByVal layer As IntPtr, ByVal minX As Double, ByVal minY As Double, ByVal maxX As Double, ByVal maxY As Double)
         Private Declare Function OGR_L_GetNextFeature Lib "gdal" (ByVal layer As IntPtr) As IntPtr
         Private Declare Function OGR_L_GetExtent Lib "gdal" (ByVal layer As IntPtr, <[In](), Out()> ByVal extent As Envelope, ByVal force As Integer) As Integer
-        Private handle As IntPtr
-        ' The data source that made this layer by ExecuteSQL, and takes it back on Dispose.
-        Private ReadOnly resultOf As DataSource
+        Friend handle As IntPtr
 
-        Friend Sub New(ByVal handle As IntPtr, ByVal resultOf As DataSource)
+        Friend Sub New(ByVal handle As IntPtr)
             Me.handle = handle
-            Me.resultOf = resultOf
         End Sub
 
         Public Function GetFeatureCount(ByVal force As Integer) As Long
@@ -236,7 +241,7 @@ Namespace OGR
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            If resultOf IsNot Nothing AndAlso handle <> IntPtr.Zero Then resultOf.ReleaseResultSet(handle)
+            ' The layer belongs to its data source, which frees it.
             handle = IntPtr.Zero
         End Sub
     End Class
@@ -298,7 +303,9 @@ Namespace OSR
     Public Class SpatialReference
         Private Declare Function OSRNewSpatialReference Lib "gdal" (<MarshalAs(UnmanagedType.LPStr)> ByVal wkt As String) As IntPtr
         Private Declare Function OSRGetAuthorityCode Lib "gdal" (ByVal reference As IntPtr, <MarshalAs(UnmanagedType.LPStr)> ByVal key As String) As IntPtr
-        Private Declare Function OSRSetWellKnownGeogCS Lib "gdal" (ByVal reference As IntPtr, <MarshalAs(UnmanagedType.LPStr)> ByVal name As String) As Integer
+        Private Declare Function OSRSetFromUserInput Lib "gdal" (ByVal reference As IntPtr, <MarshalAs(UnmanagedType.LPStr)> ByVal definition As String) As Integer
+        Private Declare Function OSRIsGeographic Lib "gdal" (ByVal reference As IntPtr) As Integer
+        Private Declare Function OSRIsProjected Lib "gdal" (ByVal reference As IntPtr) As Integer
         Private Declare Function OSRExportToWkt Lib "gdal" (ByVal reference As IntPtr, ByRef wkt As IntPtr) As Integer
         Private Declare Function OSRGetLinearUnits Lib "gdal" (ByVal reference As IntPtr, ByVal name As IntPtr) As Double
         Private Declare Sub OSRDestroySpatialReference Lib "gdal" (ByVal reference As IntPtr)
@@ -314,8 +321,16 @@ Namespace OSR
             Return GDAL.Gdal.Text(GDAL.Gdal.Checked(Function() OSRGetAuthorityCode(handle, key)))
         End Function
 
-        Public Function SetWellKnownGeogCS(ByVal name As String) As Integer
-            Return GDAL.Gdal.Checked(Function() OSRSetWellKnownGeogCS(handle, name))
+        Public Function SetFromUserInput(ByVal definition As String) As Integer
+            Return GDAL.Gdal.Succeeded(GDAL.Gdal.Checked(Function() OSRSetFromUserInput(handle, definition)))
+        End Function
+
+        Public Function IsGeographic() As Integer
+            Return OSRIsGeographic(handle)
+        End Function
+
+        Public Function IsProjected() As Integer
+            Return OSRIsProjected(handle)
         End Function
 
         Public Function ExportToWkt(ByRef argout As String) As Integer
@@ -323,7 +338,7 @@ Namespace OSR
             Dim result As Integer = GDAL.Gdal.Checked(Function() OSRExportToWkt(handle, wkt))
             argout = GDAL.Gdal.Text(wkt)
             VSIFree(wkt)
-            Return result
+            Return GDAL.Gdal.Succeeded(result)
         End Function
 
         Public Function GetLinearUnits() As Double
