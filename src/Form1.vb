@@ -758,7 +758,8 @@ ReEval64:
     ''' <summary>
     ''' gdal_translate can't read and write the same file, so the tile is renamed to TName + ".tif"
     ''' first, translated back to TName and the copy deleted, or renamed back if that fails. JPEG
-    ''' with YCbCr applies only to the 3-band byte imagery tiles. Elevation tiles are left untouched and the result stays False.
+    ''' with YCbCr applies only to the 3-band byte imagery tiles. Elevation tiles are left
+    ''' untouched and the result stays False.
     ''' </summary>
     Private Function CompressTile(ByVal TName As String)
         Dim FromFName As String
