@@ -368,7 +368,7 @@ SkipThisFile:
                 thisdataset = Gdal.Open(foundFile, Access.GA_ReadOnly)
 
                 thisdataset.GetGeoTransform(adfGeoTransform)
-                'We need the PixelSize though to find if we need to generate overlays
+                'We need the PixelSize though to find if we need to generate overviews
                 OldPixSize = -adfGeoTransform(5)
 
                 thisdataset.Dispose()
@@ -383,7 +383,7 @@ SkipThisFile:
             ' CompressTile rebuilds the file through gdal_translate, which writes only the base
             ' raster here, so overviews are added after it.
             CompressTile(foundFile)
-            GenerateOverlays(foundFile)
+            GenerateOverviews(foundFile)
         Next
 
         MsgBox("Compression and overviews complete. ")
@@ -693,8 +693,8 @@ ReEval64:
     ''' </summary>
     Private Function MergeTwoGTiffsUseWarp(ByVal Source As String, ByVal Destination As String)
         Dim result As Boolean
-        Dim MergeFileName, TransFormInfo2 As String
-        Dim TransFormInfo As String
+        Dim MergeFileName, DestinationNoData As String
+        Dim SourceNoData As String
         Dim i As Integer
 
 
@@ -706,14 +706,14 @@ ReEval64:
         End Try
         result = False
 
-        TransFormInfo = "0"
-        TransFormInfo2 = "0"
+        SourceNoData = "0"
+        DestinationNoData = "0"
         If ElevationData.Checked = True Then
-            TransFormInfo = "0"
-            TransFormInfo2 = "0"
+            SourceNoData = "0"
+            DestinationNoData = "0"
         End If
 
-        If result = False Then result = RunExe("gdalwarp", " -s_srs epsg:4326 -t_srs epsg:4326 -srcnodata " & TransFormInfo & " -dstnodata " & TransFormInfo2 & " --config GDAL_CACHEMAX 400 -wm 400 " & Chr(34) & Source & Chr(34) & " " & Chr(34) & Destination & Chr(34), False)
+        If result = False Then result = RunExe("gdalwarp", " -s_srs epsg:4326 -t_srs epsg:4326 -srcnodata " & SourceNoData & " -dstnodata " & DestinationNoData & " --config GDAL_CACHEMAX 400 -wm 400 " & Chr(34) & Source & Chr(34) & " " & Chr(34) & Destination & Chr(34), False)
 
         If result = True Then
 
@@ -788,7 +788,7 @@ ReEval64:
     ''' Factors 2 to 64 are six overviews. Together with full resolution they make the seven Levels
     ''' and LevelsNum=7 written to mosaic.properties.
     ''' </summary>
-    Private Function GenerateOverlays(ByVal TName As String)
+    Private Function GenerateOverviews(ByVal TName As String)
         If ElevationData.Checked = True Then
             Return RunExe("gdaladdo", "-r gauss --config INTERLEAVE_OVERVIEW PIXEL " + Chr(34) + TName + Chr(34) + " 2 4 8 16 32 64")
         Else
@@ -918,7 +918,7 @@ ReEval64:
                 thisdataset = Gdal.Open(foundFile, Access.GA_ReadOnly)
 
                 thisdataset.GetGeoTransform(adfGeoTransform)
-                'We need the PixelSize though to find if we need to generate overlays
+                'We need the PixelSize though to find if we need to generate overviews
                 DirectoryResolutionDeg = -adfGeoTransform(5)
                 thisdataset.Dispose()
 
@@ -1086,9 +1086,9 @@ ReEval64:
             ' 0.000143971695168.
             WarpToGTiff4326(VRTFile, TIFFFile, "4326", DirectoryResolutionDeg, InterpolationMethod.SelectedItem)
             'Compress single tiles
-            'Generate over lays for single tiles
+            'Generate overviews for single tiles
             CompressTile(TIFFFile)
-            GenerateOverlays(TIFFFile)
+            GenerateOverviews(TIFFFile)
 
         Next
 
