@@ -132,11 +132,10 @@ SkipFile:
 
         ProgressBar1.Maximum = FakeImageCount
         ProgressBar1.Value = 0
-        Dim DResult As DialogResult
-        ' Style 1 is OK/Cancel. MsgBoxResult.Cancel and DialogResult.Cancel both have the value 2.
-        DResult = MsgBox("Ready to process folder: " + ImageFolder.Text + ". Click cancel to stop, Ok to proceed", 1)
+        Dim DResult As MsgBoxResult
+        DResult = MsgBox("Ready to process folder: " + ImageFolder.Text + ". Click cancel to stop, Ok to proceed", MsgBoxStyle.OkCancel)
 
-        If DResult = DialogResult.Cancel Then MsgBox("Exiting. Nothing done.") : Exit Sub
+        If DResult = MsgBoxResult.Cancel Then MsgBox("Exiting. Nothing done.") : Exit Sub
 
         Dim PixWidth As Integer
         Dim PixHeight As Integer
@@ -464,7 +463,7 @@ ReEval64:
         Dim LatitudeFraction As Double = Latitude - LatitudeDeg
         ' Rows count north from the whole degree. 0.3 / 0.125 = 2.4, floor 2, so the letter is
         ' Chr(65 + 2) = "C".
-        Dim QuadLetterDegLatitude As String = Chr(CInt(65 + Math.Floor(LatitudeFraction / 0.125))).ToString
+        Dim QuadLetterDegLatitude As String = Chr(CInt(65 + Math.Floor(LatitudeFraction / 0.125)))
 
         'figure out the Quadrant bit next
 
@@ -600,7 +599,7 @@ ReEval64:
         SetEnvironmentVariable("PROJSO", Path.Combine(FWTools_Dir_64Bit, "bin", "proj.dll"))
         SetEnvironmentVariable("GEOTIFF_CSV", Path.Combine(FWTools_Dir_64Bit, "data"))
         SetEnvironmentVariable("GDAL_DATA", Path.Combine(FWTools_Dir_64Bit, "data"))
-        SetEnvironmentVariable("FWTOOLS_DIR", FWTools_Dir_64Bit + "")
+        SetEnvironmentVariable("FWTOOLS_DIR", FWTools_Dir_64Bit)
         ' PATH is rebuilt from OriginalPath on every switch, so repeated switches never stack
         ' FWTools directories. OriginalPath must be read in Form1_Load before the first
         ' Set64BitEnv.
@@ -617,7 +616,7 @@ ReEval64:
         SetEnvironmentVariable("PROJ_LIB", Path.Combine(FWTools_Dir_32Bit, "proj_lib"))
         SetEnvironmentVariable("GEOTIFF_CSV", Path.Combine(FWTools_Dir_32Bit, "data"))
         SetEnvironmentVariable("GDAL_DATA", Path.Combine(FWTools_Dir_32Bit, "data"))
-        SetEnvironmentVariable("FWTOOLS_DIR", FWTools_Dir_32Bit + "")
+        SetEnvironmentVariable("FWTOOLS_DIR", FWTools_Dir_32Bit)
         SetEnvironmentVariable("PATH", Path.Combine(FWTools_Dir_32Bit, "bin") + Path.PathSeparator + Path.Combine(FWTools_Dir_32Bit, "python") + Path.PathSeparator + OriginalPath)
         SetEnvironmentVariable("PYTHONPATH", Path.Combine(FWTools_Dir_32Bit, "pymod"))
         SetEnvironmentVariable("PROJSO", Path.Combine(FWTools_Dir_32Bit, "bin", "proj.dll"))
@@ -805,16 +804,13 @@ ReEval64:
 
         Dim NewApp As System.Diagnostics.Process
         Dim AppStartInfo As ProcessStartInfo
-        Dim szPath As String
-
-        szPath = ExeName
 
         If Do32Bit = True Then
             Set32BitEnv()
         End If
 
         NewApp = New System.Diagnostics.Process
-        AppStartInfo = New System.Diagnostics.ProcessStartInfo(szPath)
+        AppStartInfo = New System.Diagnostics.ProcessStartInfo(ExeName)
         AppStartInfo.Arguments = ExeArgs.Replace("\", Path.DirectorySeparatorChar)
         NewApp.StartInfo = AppStartInfo
         NewApp.Start()
